@@ -194,7 +194,7 @@ Public Class Console
                 Session.ph.data = Session.dh
                 ' 出力テンプレートの設定を行う
                 Session.ph.SetControlSettings("1", System.Configuration.ConfigurationSettings.AppSettings("template_file"), 5, 1, 6, 1, 62, 68, "ax", "")
-                Session.ph.SetDetailSettings("1", "allocation/link/journal_date", 1, 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/journal_date", "A", 0, 23, "")
 
                 ' 出力ファイル名を設定する
                 Session.ph.OutPutFileName = export_folder_allocation.Text + "\result_" + Format(Now, "yyyyMMddhhmm") + ".xls"
