@@ -508,6 +508,26 @@ namespace JalvoRia.PDF.Objects
 			{
 				m_useChars = useChars;
 				m_glyphIdxs = glyphIdxs;
+
+				// Maps each glyph index written in the content back to its character.
+				StringBuilder buf = new StringBuilder("/CIDInit /ProcSet findresource begin 12 dict begin begincmap\n"
+					+ "/CIDSystemInfo << /Registry (Adobe) /Ordering (UCS) /Supplement 0 >> def\n"
+					+ "/CMapName /Adobe-Identity-UCS def /CMapType 2 def\n1 begincodespacerange <0000> <FFFF> endcodespacerange\n");
+				for (int i = 0; i < useChars.Length; i++)
+				{
+					if (i % 100 == 0)
+					{
+						buf.AppendFormat("{0} beginbfchar\n", Math.Min(100, useChars.Length - i));
+					}
+					buf.AppendFormat("<{0:X4}> <{1:X4}>\n", glyphIdxs[i], (int)useChars[i]);
+					if (i % 100 == 99 || i == useChars.Length - 1)
+					{
+						buf.Append("endbfchar\n");
+					}
+				}
+				buf.Append("endcmap CMapName currentdict /CMap defineresource pop end end");
+				byte [] data = Encoding.ASCII.GetBytes(buf.ToString());
+				m_MemoryStream.Write(data, 0, data.Length);
 			}
 
 		}
@@ -752,10 +772,31 @@ namespace JalvoRia.PDF.Objects
 				return base.ToString() + "(FontFile2)";
 			}
 
+			/// <summary>
+			/// The FontFile2 stream: below PDF 1.5 the whole font; from 1.5 a subset whose glyph
+			/// glyphIdxs[i] draws useChars[i], glyphs 0 and 1 kept from the font.
+			/// </summary>
 			public void Commit(Char [] useChars, Int32 [] glyphIdxs)
 			{
 				m_useChars = useChars;
 				m_glyphIdxs = glyphIdxs;
+
+				byte [] data = m_FontReader.m_Data;
+				if (!m_DontOptimize)
+				{
+					int [] glyphs = new int [2 + glyphIdxs.Length];
+					for (int i = 0; i < glyphs.Length; i++)
+					{
+						glyphs[i] = i < 2 ? i : -1;
+					}
+					for (int i = 0; i < useChars.Length; i++)
+					{
+						glyphs[glyphIdxs[i]] = m_FontReader.cmap.GetGlyphIndex(useChars[i]);
+					}
+					data = m_FontReader.Subset(glyphs);
+				}
+				m_Dictionary["Length1"] = data.Length;
+				m_MemoryStream.Write(data, 0, data.Length);
 			}
 		}
 	}

@@ -1,0 +1,97 @@
+using System;
+using System.Diagnostics;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Text.RegularExpressions;
+using JalvoRia.PDF;
+using JalvoRia.PDF.Objects;
+using UglyToad.PdfPig;
+using Xunit;
+
+public class FontTests
+{
+	private static string DrawText(float version, bool embed, string fontName, string text)
+	{
+		PDFDocument doc = new PDFDocument(version, embed);
+		doc.Pages.CreatePage().GetGraphics().DrawString(text, new Font(fontName, 24), Brushes.Black, 10, 10);
+		return DocumentTests.Save(doc);
+	}
+
+	private static byte [] Render(string pdf)
+	{
+		ProcessStartInfo info = new ProcessStartInfo("pdftoppm", "-gray -r 36 \"" + pdf + "\" \"" + pdf + "\"");
+		info.UseShellExecute = false;
+		Process.Start(info).WaitForExit();
+		return File.ReadAllBytes(Directory.GetFiles(Path.GetDirectoryName(pdf), Path.GetFileName(pdf) + "*.pgm").Single());
+	}
+
+	[Fact]
+	public void StandardFontIsWinAnsiTrueTypeWithWidthsAndEscapedText()
+	{
+		PDFDocument doc = new PDFDocument(1.4f, false);
+		ResourcesObject res = doc.Pages.CreatePage().Resource;
+		FontObject arial = res.ResourceManager.GetFontObject("Arial");
+		int width;
+		Assert.Equal("/F1 1 Tf (a\\(b\\)\\\\)Tj ", arial.SetUseText("a(b)\\", res, out width));
+
+		string raw = DocumentTests.Raw(DocumentTests.Save(doc));
+		Match font = Regex.Match(raw, @"/Subtype /TrueType /Name /F1 /BaseFont /LiberationSans /Encoding /WinAnsiEncoding /FontDescriptor << /Type /FontDescriptor .*? >> /FirstChar 40 /LastChar 98 /Widths \[([\d ]+)\]");
+		Assert.True(font.Success);
+		int [] widths = font.Groups[1].Value.Trim().Split(' ').Select(int.Parse).ToArray();
+		Assert.Equal(59, widths.Length);
+		Assert.Equal(333, widths[0]);
+		Assert.Equal(556, widths['a' - 40]);
+		Assert.Equal(widths['a' - 40] + widths[0] + widths['b' - 40] + widths[1] + widths['\\' - 40], width);
+		Assert.DoesNotContain("/FontFile2", raw);
+	}
+
+	[Fact]
+	public void OtherFontsAreType0AndTheirTextReadsBackThroughToUnicode()
+	{
+		string pdf = DrawText(1.4f, false, "IPAGothic", "Hello 配賦");
+
+		string raw = DocumentTests.Raw(pdf);
+		Assert.Contains("/Subtype /Type0 /Name /F1 /BaseFont /IPAGothic /Encoding /Identity-H /DescendantFonts [", raw);
+		Assert.Matches(@"/Subtype /CIDFontType2 /BaseFont /IPAGothic .* /DW \d+ .* /W \[", raw);
+		Assert.DoesNotContain("/FontFile2", raw);
+		using (PdfDocument doc = PdfDocument.Open(File.ReadAllBytes(pdf)))
+		{
+			Assert.Equal("Hello 配賦", doc.GetPage(1).Text);
+		}
+	}
+
+	[Fact]
+	public void EmbeddedWholeFontAndRenumberedSubsetDrawTheSameGlyphs()
+	{
+		string whole = DrawText(1.4f, true, "IPAGothic", "abca 配賦");
+		string subset = DrawText(1.5f, true, "IPAGothic", "abca 配賦");
+
+		string raw = DocumentTests.Raw(subset);
+		Assert.Contains("/F1 1 Tf <0002000300040002000500060007>Tj", raw);
+		int wholeLength = int.Parse(Regex.Match(DocumentTests.Raw(whole), @"/Length1 (\d+)").Groups[1].Value);
+		int subsetLength = int.Parse(Regex.Match(raw, @"/Length1 (\d+)").Groups[1].Value);
+		Assert.Equal(File.ReadAllBytes(JalvoRia.PDF.Font.FontReader.GetFilename("IPAGothic")).Length, wholeLength);
+		Assert.InRange(subsetLength, 100, wholeLength / 100);
+		using (PdfDocument doc = PdfDocument.Open(File.ReadAllBytes(subset)))
+		{
+			Assert.Equal("abca 配賦", doc.GetPage(1).Text);
+		}
+		byte [] picture = Render(whole);
+		Assert.InRange(picture.Count(b => b < 100), 100, picture.Length / 2);
+		Assert.Equal(picture, Render(subset));
+		Assert.Equal(picture, Render(DrawText(1.4f, false, "IPAGothic", "abca 配賦")));
+	}
+
+	[Fact]
+	public void CharactersNoFontHasAreDropped()
+	{
+		string pdf = DrawText(1.4f, false, "Arial", "A\u0F00B");
+
+		Assert.Matches(@"/F1 1 Tf <[0-9A-F]{8}>Tj", DocumentTests.Raw(pdf));
+		using (PdfDocument doc = PdfDocument.Open(File.ReadAllBytes(pdf)))
+		{
+			Assert.Equal("AB", doc.GetPage(1).Text);
+		}
+	}
+}
