@@ -9,6 +9,9 @@ using JalvoRia.PDF.Objects;
 using UglyToad.PdfPig;
 using Xunit;
 
+// Mono was seen to fail loading the PDF reader when two tests first use it at once.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 public class DocumentTests
 {
 	internal static string Save(PDFDocument doc)
@@ -62,7 +65,7 @@ public class DocumentTests
 		doc.Pages.CreatePage();
 		doc.Pages.CreatePage().PaperSize = new SizeF(842, 595);
 		doc.Info.Title = "配賦結果 (2)";
-		doc.Info.Author = "Sample";
+		doc.Info.Author = "Sample (1) \\";
 		doc.Info.Subject = "removed";
 		doc.Info.Subject = null;
 
@@ -74,7 +77,7 @@ public class DocumentTests
 			Assert.Equal(842, pdf.GetPage(1).Height);
 			Assert.Equal(842, pdf.GetPage(2).Width);
 			Assert.Equal("配賦結果 (2)", pdf.Information.Title);
-			Assert.Equal("Sample", pdf.Information.Author);
+			Assert.Equal("Sample (1) \\", pdf.Information.Author);
 			Assert.Null(pdf.Information.Subject);
 		}
 	}

@@ -64,23 +64,24 @@ public class FontTests
 	[Fact]
 	public void EmbeddedWholeFontAndRenumberedSubsetDrawTheSameGlyphs()
 	{
-		string whole = DrawText(1.4f, true, "IPAGothic", "abca 配賦");
-		string subset = DrawText(1.5f, true, "IPAGothic", "abca 配賦");
+		// é is a composite glyph in Liberation Sans, the face that stands for Arial here.
+		string whole = DrawText(1.4f, true, "Arial", "abca é");
+		string subset = DrawText(1.5f, true, "Arial", "abca é");
 
 		string raw = DocumentTests.Raw(subset);
-		Assert.Contains("/F1 1 Tf <0002000300040002000500060007>Tj", raw);
+		Assert.Contains("/F1 1 Tf <000200030004000200050006>Tj", raw);
 		int wholeLength = int.Parse(Regex.Match(DocumentTests.Raw(whole), @"/Length1 (\d+)").Groups[1].Value);
 		int subsetLength = int.Parse(Regex.Match(raw, @"/Length1 (\d+)").Groups[1].Value);
-		Assert.Equal(File.ReadAllBytes(JalvoRia.PDF.Font.FontReader.GetFilename("IPAGothic")).Length, wholeLength);
-		Assert.InRange(subsetLength, 100, wholeLength / 100);
+		Assert.Equal(File.ReadAllBytes(JalvoRia.PDF.Font.FontReader.GetFilename("Arial")).Length, wholeLength);
+		Assert.InRange(subsetLength, 100, wholeLength / 10);
 		using (PdfDocument doc = PdfDocument.Open(File.ReadAllBytes(subset)))
 		{
-			Assert.Equal("abca 配賦", doc.GetPage(1).Text);
+			Assert.Equal("abca é", doc.GetPage(1).Text);
 		}
 		byte [] picture = Render(whole);
-		Assert.InRange(picture.Count(b => b < 100), 100, picture.Length / 2);
+		Assert.InRange(picture.Count(b => b < 100), 50, picture.Length / 2);
 		Assert.Equal(picture, Render(subset));
-		Assert.Equal(picture, Render(DrawText(1.4f, false, "IPAGothic", "abca 配賦")));
+		Assert.Equal(picture, Render(DrawText(1.4f, false, "Arial", "abca é")));
 	}
 
 	[Fact]
