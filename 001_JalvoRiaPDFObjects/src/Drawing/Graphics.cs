@@ -13,6 +13,7 @@ namespace JalvoRia.PDF.Drawing
 	{
 		protected PageObject m_Page;
 
+		/// <param name="surface">the caller's own surface; nothing is drawn on it here</param>
 		internal Graphics(PageObject page, System.Drawing.Graphics surface) : base()
 		{
 			m_Page = page;
