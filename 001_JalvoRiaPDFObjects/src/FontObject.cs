@@ -713,6 +713,17 @@ namespace JalvoRia.PDF.Objects
 				m_UseChars = new Hashtable();
 
 				objs.Add(m_FontFile);
+				if (!m_DontOptimize)
+				{
+					// A subset is named with a six-letter tag, here from its place in the document.
+					string tag = "";
+					for (int n = objs.Count, i = 0; i < 6; i++, n /= 26)
+					{
+						tag = (char)('A' + n % 26) + tag;
+					}
+					m_FontReader.AsciiName = tag + "+" + m_FontReader.AsciiName;
+					m_Dictionary["FontName"] = "/" + m_FontReader.AsciiName;
+				}
 				m_Dictionary["Flags"] = 4;
 				m_Dictionary["FontFile2"] = new ReferenceObject(m_FontFile);
 			}

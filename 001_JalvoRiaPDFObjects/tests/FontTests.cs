@@ -70,6 +70,8 @@ public class FontTests
 
 		string raw = DocumentTests.Raw(subset);
 		Assert.Contains("/F1 1 Tf <000200030004000200050006>Tj", raw);
+		Assert.Matches("/BaseFont /[A-Z]{6}\\+LiberationSans /Encoding /Identity-H", raw);
+		Assert.DoesNotContain("+", Regex.Match(DocumentTests.Raw(whole), "/BaseFont /[^ ]+").Value);
 		int wholeLength = int.Parse(Regex.Match(DocumentTests.Raw(whole), @"/Length1 (\d+)").Groups[1].Value);
 		int subsetLength = int.Parse(Regex.Match(raw, @"/Length1 (\d+)").Groups[1].Value);
 		Assert.Equal(File.ReadAllBytes(JalvoRia.PDF.Font.FontReader.GetFilename("Arial")).Length, wholeLength);
