@@ -33,6 +33,14 @@ namespace JalvoRia.PDF.Objects
 			return s_Latin1.GetBytes(text);
 		}
 
+		/// <summary>
+		/// A real number in invariant form with at most four decimals.
+		/// </summary>
+		internal static string Number(double value)
+		{
+			return value.ToString("0.####", CultureInfo.InvariantCulture);
+		}
+
 		internal void Write(object value)
 		{
 			if (value is string)
@@ -42,7 +50,7 @@ namespace JalvoRia.PDF.Objects
 			}
 			else if (value is float || value is double)
 			{
-				Write(Convert.ToDouble(value).ToString("0.####", CultureInfo.InvariantCulture));
+				Write(Number(Convert.ToDouble(value)));
 			}
 			else if (value is IFormattable)
 			{

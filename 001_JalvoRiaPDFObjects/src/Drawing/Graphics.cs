@@ -2,7 +2,6 @@ namespace JalvoRia.PDF.Drawing
 {
 	using System;
 	using System.Drawing;
-	using System.Globalization;
 	using JalvoRia.PDF.Objects;
 
 	/// <summary>
@@ -72,7 +71,7 @@ namespace JalvoRia.PDF.Drawing
 			string [] s = new string [values.Length];
 			for (int i = 0; i < values.Length; i++)
 			{
-				s[i] = values[i].ToString("0.####", CultureInfo.InvariantCulture);
+				s[i] = PDFWriter.Number(values[i]);
 			}
 			return string.Join(" ", s);
 		}
