@@ -143,7 +143,7 @@ namespace JalvoRia.PDF.Objects
 
 				// One width per code from FirstChar to LastChar, including unused codes in the
 				// gap; a missing glyph gets the font's maximum advance.
-				Object [] widths = new Object [l - f + 1];
+				Object [] widths = new Object [Math.Max(l - f + 1, 0)];
 				HmtxTable hmtx = m_FontReader.hmtx;
 				CmapTable cmap = m_FontReader.cmap;
 				int unit = m_FontReader.head.unitsPerE;

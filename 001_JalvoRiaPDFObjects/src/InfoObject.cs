@@ -83,7 +83,7 @@ namespace JalvoRia.PDF.Objects
 		{
 			get
 			{
-				String st = ((StringObject)Get("CreationDate")).Value;
+				String st = (string)Get("CreationDate");
 				return DateTime.Parse(st);
 			}
 			set
@@ -100,7 +100,7 @@ namespace JalvoRia.PDF.Objects
 			object ret = this.m_Dictionary[item];
 			if (ret != null)
 			{
-				return ret;
+				return ((StringObject)ret).Value;
 			}
 			else
 			{

@@ -68,6 +68,10 @@ public class DocumentTests
 		doc.Info.Author = "Sample (1) \\";
 		doc.Info.Subject = "removed";
 		doc.Info.Subject = null;
+		Assert.Equal("配賦結果 (2)", doc.Info.Title);
+		Assert.Equal("Sample (1) \\", doc.Info.Author);
+		Assert.Equal("", doc.Info.Subject);
+		Assert.Equal(DateTime.Now.Date, doc.Info.CreationDate.Date);
 
 		using (PdfDocument pdf = PdfDocument.Open(File.ReadAllBytes(Save(doc))))
 		{

@@ -44,6 +44,10 @@ public class FontTests
 		Assert.Equal(556, widths['a' - 40]);
 		Assert.Equal(widths['a' - 40] + widths[0] + widths['b' - 40] + widths[1] + widths['\\' - 40], width);
 		Assert.DoesNotContain("/FontFile2", raw);
+
+		PDFDocument unused = new PDFDocument(1.4f, false);
+		unused.Pages.CreatePage().Resource.ResourceManager.GetFontObject("Arial");
+		Assert.Matches("/Subtype /TrueType .* /Widths \\[ ?\\]", DocumentTests.Raw(DocumentTests.Save(unused)));
 	}
 
 	[Fact]
@@ -84,6 +88,31 @@ public class FontTests
 		Assert.InRange(picture.Count(b => b < 100), 50, picture.Length / 2);
 		Assert.Equal(picture, Render(subset));
 		Assert.Equal(picture, Render(DrawText(1.4f, false, "Arial", "abca é")));
+	}
+
+	[Fact]
+	public void CharactersTheFontLacksComeFromItsLinkFont()
+	{
+		string key = @"EUDC\" + System.Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage;
+		string face = new Font("Arial", 10).Name;
+		using (Microsoft.Win32.RegistryKey rk = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(key))
+		{
+			rk.SetValue(face, JalvoRia.PDF.Font.FontReader.GetFilename("IPAGothic"));
+		}
+		try
+		{
+			string pdf = DrawText(1.4f, false, "Arial", "A配B");
+
+			Assert.Matches(@"/F1 1 Tf <[0-9A-F]{4}>Tj /F2 1 Tf <[0-9A-F]{4}>Tj /F1 1 Tf <[0-9A-F]{4}>Tj", DocumentTests.Raw(pdf));
+			using (PdfDocument doc = PdfDocument.Open(File.ReadAllBytes(pdf)))
+			{
+				Assert.Equal("A配B", doc.GetPage(1).Text);
+			}
+		}
+		finally
+		{
+			Microsoft.Win32.Registry.CurrentUser.OpenSubKey(key, true).DeleteValue(face);
+		}
 	}
 
 	[Fact]
