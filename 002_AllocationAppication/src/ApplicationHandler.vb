@@ -27,8 +27,14 @@ Public Class ApplicationHandler
         info.Arguments = argument
         '作業ディレクトリの指定
         info.WorkingDirectory = work_directory
+        'Unixではxdg-openに関連付けられたプログラムで開かせる（パスの\は/に、引数はファイルの後）
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            info.FileName = "xdg-open"
+            info.Arguments = (Chr(34) & file_name.Replace("\", "/") & Chr(34) & " " & argument).Trim()
+            info.UseShellExecute = False
+        End If
 
-        ' UseShellExecute keeps its .NET Framework default of True, so file_name may also be a
+        ' On Windows UseShellExecute keeps its .NET Framework default of True, so file_name may also be a
         ' document opened by its associated program.
         Try
             ' Both handlers rethrow to the caller; nothing is logged here.

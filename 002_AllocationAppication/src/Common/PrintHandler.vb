@@ -680,6 +680,12 @@ Public Class PrintHandler
             process.StartInfo.FileName = file_name
             ' "Open" uses the file's associated program rather than running the file.
             process.StartInfo.Verb = "Open"
+            ' Unixではxdg-openに関連付けられたプログラムで開かせる（パスの\は/に）
+            If Environment.OSVersion.Platform = PlatformID.Unix Then
+                process.StartInfo.FileName = "xdg-open"
+                process.StartInfo.Arguments = Chr(34) & file_name.Replace("\", "/") & Chr(34)
+                process.StartInfo.UseShellExecute = False
+            End If
             process.Start()
         Catch ex As Exception
             Return
