@@ -71,7 +71,7 @@ public class DocumentTests
 		Assert.Equal("配賦結果 (2)", doc.Info.Title);
 		Assert.Equal("Sample (1) \\", doc.Info.Author);
 		Assert.Equal("", doc.Info.Subject);
-		Assert.Equal(DateTime.Now.Date, doc.Info.CreationDate.Date);
+		Assert.InRange(doc.Info.CreationDate, DateTime.Now.AddMinutes(-1), DateTime.Now);
 
 		using (PdfDocument pdf = PdfDocument.Open(File.ReadAllBytes(Save(doc))))
 		{
