@@ -175,7 +175,7 @@ namespace JalvoRia.PDF.Objects
 				{
 					// The high 16 bits of the stored value hold the index returned by the
 					// descriptor, the low 16 bits the raw glyph index.
-					int page = (int)(uint)m_UseChars[c] >> 16;
+					int page = (int)((uint)m_UseChars[c] >> 16);
 					Object o = used[page];
 					if (o != null)
 					{
@@ -196,7 +196,7 @@ namespace JalvoRia.PDF.Objects
 				int idx = 0;
 				foreach (char c in useChars)
 				{
-					glyphIdxs[idx++] = (int)(uint)m_UseChars[c] >> 16;
+					glyphIdxs[idx++] = (int)((uint)m_UseChars[c] >> 16);
 				}
 
 				m_ToUnicode.Commit(useChars, glyphIdxs);
@@ -279,7 +279,7 @@ namespace JalvoRia.PDF.Objects
 			}
 			else
 			{
-				page = (int)(uint)o >> 16;
+				page = (int)((uint)o >> 16);
 				gidx = (int)(uint)o & 0xFFFF;
 			}
 
@@ -435,7 +435,7 @@ namespace JalvoRia.PDF.Objects
 								ArrayList list = new ArrayList();
 								// Every link list starts with Microsoft Sans Serif, after which
 								// the linked family names are added; the font itself is then put
-								// first.
+								// first. Of two entries that normalise to one face the later is kept.
 								list.Add("Microsoft Sans Serif");
 								foreach (string l in links)
 								{
@@ -451,10 +451,11 @@ namespace JalvoRia.PDF.Objects
 								}
 								System.Drawing.Font font2 = new System.Drawing.Font(name, 10);
 								list.Insert(0, font2.Name);
-								s_LinkFontNames.Add(font2.Name, (string [])list.ToArray(typeof(string)));
+								s_LinkFontNames[font2.Name] = (string [])list.ToArray(typeof(string));
 								font2.Dispose();
 							}
 						}
+						rk.Close();
 					}
 				}
 

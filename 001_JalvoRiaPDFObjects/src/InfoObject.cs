@@ -1,6 +1,7 @@
 namespace JalvoRia.PDF.Objects
 {
 	using System;
+	using System.Globalization;
 
 	/// <summary>
 	/// Document information dictionary; every value is stored as a PDF string.
@@ -84,11 +85,12 @@ namespace JalvoRia.PDF.Objects
 			get
 			{
 				String st = (string)Get("CreationDate");
-				return DateTime.Parse(st);
+				return DateTime.ParseExact(st.Substring(2), "yyyyMMddHHmmss", CultureInfo.InvariantCulture);
 			}
 			set
 			{
-				Set("CreationDate", value);
+				// PDF date form: D:YYYYMMDDHHmmSS
+				Set("CreationDate", "D:" + value.ToString("yyyyMMddHHmmss", CultureInfo.InvariantCulture));
 			}
 		}
 

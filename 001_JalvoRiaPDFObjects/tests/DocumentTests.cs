@@ -73,7 +73,9 @@ public class DocumentTests
 		Assert.Equal("", doc.Info.Subject);
 		Assert.InRange(doc.Info.CreationDate, DateTime.Now.AddMinutes(-1), DateTime.Now);
 
-		using (PdfDocument pdf = PdfDocument.Open(File.ReadAllBytes(Save(doc))))
+		string path = Save(doc);
+		Assert.Matches(@"/CreationDate \(D:\d{14}\)", Raw(path));
+		using (PdfDocument pdf = PdfDocument.Open(File.ReadAllBytes(path)))
 		{
 			Assert.Equal(1.5, (double)pdf.Version);
 			Assert.Equal(2, pdf.NumberOfPages);

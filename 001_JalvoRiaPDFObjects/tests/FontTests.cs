@@ -3,6 +3,7 @@ using System.Diagnostics;
 using System.Drawing;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Text.RegularExpressions;
 using JalvoRia.PDF;
 using JalvoRia.PDF.Objects;
@@ -63,6 +64,8 @@ public class FontTests
 		{
 			Assert.Equal("Hello 配賦", doc.GetPage(1).Text);
 		}
+		// 鴨 is glyph 0x8001 in HanaMinA; drawn a second time it comes from the font's cache.
+		Assert.Contains("<80018001>Tj", DocumentTests.Raw(DrawText(1.4f, false, "HanaMinA", "鴨鴨")));
 	}
 
 	[Fact]
@@ -112,6 +115,36 @@ public class FontTests
 		finally
 		{
 			Microsoft.Win32.Registry.CurrentUser.OpenSubKey(key, true).DeleteValue(face);
+		}
+	}
+
+	[Fact]
+	public void SystemLinkListSuppliesMissingCharactersWhenTwoEntriesNameOneFace()
+	{
+		string key = @"SOFTWARE\Microsoft\Windows NT\CurrentVersion\FontLink\SystemLink";
+		string face = new Font("Arial", 10).Name;
+		FieldInfo table = typeof(FontObject).GetField("s_LinkFontNames", BindingFlags.NonPublic | BindingFlags.Static);
+		using (Microsoft.Win32.RegistryKey rk = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(key))
+		{
+			rk.SetValue("Arial", new string [] {"ipag.ttf,IPAGothic"});
+			rk.SetValue(face, new string [] {"ipag.ttf,IPAGothic"});
+		}
+		table.SetValue(null, null);
+		try
+		{
+			string pdf = DrawText(1.4f, false, "Arial", "A配");
+
+			Assert.Matches(@"/F1 1 Tf <[0-9A-F]{4}>Tj /F\d 1 Tf <[0-9A-F]{4}>Tj", DocumentTests.Raw(pdf));
+			Assert.Contains("/BaseFont /IPAGothic", DocumentTests.Raw(pdf));
+		}
+		finally
+		{
+			using (Microsoft.Win32.RegistryKey rk = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(key, true))
+			{
+				rk.DeleteValue("Arial");
+				rk.DeleteValue(face);
+			}
+			table.SetValue(null, null);
 		}
 	}
 
