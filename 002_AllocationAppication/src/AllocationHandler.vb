@@ -162,6 +162,7 @@ Public Class AllocationHandler
     End Function
     Public Sub InitializeAllocation()
         Me.Clear("allocation/input")
+        Me.Clear("allocation/output")
         Me.Clear("allocation/result")
     End Sub
     Public Sub InitializeAllocationResult()

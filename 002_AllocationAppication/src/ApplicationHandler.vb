@@ -44,6 +44,8 @@ Public Class ApplicationHandler
             Throw ex
         Catch ex As Exception
             Throw ex
+        Finally
+            process.Dispose()
         End Try
 
     End Sub

@@ -29,10 +29,11 @@ Public Class ObcAllocationHandler
     ''' error) and True only after the file is closed.
     ''' </summary>
     Public Overrides Function SendData() As Boolean
+        Dim opened As Boolean = False
         Try
-            ' FileMode.Create replaces any existing file of the same name.
-            Session.cfh.OpenFile(Session.dh.GetValue(OBC_FILE_PATH_KEY, 0) & "result_" & _
-                Format(Now, "yyyyMMddhhss") & ".csv", FileMode.Create)
+            ' FileMode.Create is the handler's write mode; the name carries the time to the second.
+            opened = Session.cfh.OpenFile(Session.dh.GetValue(OBC_FILE_PATH_KEY, 0) & "result_" & _
+                Format(Now, "yyyyMMddHHmmss") & ".csv", FileMode.Create)
 
             Dim num As Long
             ' Only the journal date key sets the row count. Every other link key is read at the
@@ -65,15 +66,15 @@ Public Class ObcAllocationHandler
                 line &= "," & ConfigurationSettings.AppSettings("common_department_fix")
                 '借方科目
                 '-部課のコード
-                line &= "," & Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_LEFT_DEPARTMENT_CODE, num)
+                line &= "," & CsvField(Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_LEFT_DEPARTMENT_CODE, num))
                 '-科目のコード
-                line &= "," & Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_LEFT_ITEM_CODE, num)
+                line &= "," & CsvField(Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_LEFT_ITEM_CODE, num))
                 '-補助
-                line &= "," & Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_LEFT_SUPPORT_CODE, num)
+                line &= "," & CsvField(Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_LEFT_SUPPORT_CODE, num))
                 '借方金額
-                line &= "," & Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_LEFT_AMOUNT, num)
+                line &= "," & CsvField(Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_LEFT_AMOUNT, num))
                 '消費税
-                line &= "," & Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_LEFT_TAX, num)
+                line &= "," & CsvField(Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_LEFT_TAX, num))
                 '課税区分
                 If Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_LEFT_ITEM_CODE, num).Equals("") Then
                     ' With no debit item code the three tax columns stay empty, but their commas
@@ -97,15 +98,15 @@ Public Class ObcAllocationHandler
 
                 '貸方科目
                 '-部課のコード
-                line &= "," & Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_RIGHT_DEPARTMENT_CODE, num)
+                line &= "," & CsvField(Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_RIGHT_DEPARTMENT_CODE, num))
                 '-科目のコード
-                line &= "," & Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_RIGHT_ITEM_CODE, num)
+                line &= "," & CsvField(Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_RIGHT_ITEM_CODE, num))
                 '-補助
-                line &= "," & Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_RIGHT_SUPPORT_CODE, num)
+                line &= "," & CsvField(Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_RIGHT_SUPPORT_CODE, num))
                 '貸方金額
-                line &= "," & Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_RIGHT_AMOUNT, num)
+                line &= "," & CsvField(Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_RIGHT_AMOUNT, num))
                 '消費税
-                line &= "," & Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_RIGHT_TAX, num)
+                line &= "," & CsvField(Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_RIGHT_TAX, num))
                 '課税区分
                 If Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_RIGHT_ITEM_CODE, num).Equals("") Then
                     ' Same rule on the credit side, keyed on the credit item code.
@@ -127,7 +128,7 @@ Public Class ObcAllocationHandler
                 End If
 
                 'プロジェクトコード
-                line &= "," & Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_PROJECT_CODE, num)
+                line &= "," & CsvField(Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_PROJECT_CODE, num))
 
                 'オプション選択
                 line &= "," & ConfigurationSettings.AppSettings("common_optional_code")
@@ -136,10 +137,8 @@ Public Class ObcAllocationHandler
                 'タグ
                 line &= "," & ConfigurationSettings.AppSettings("common_tag")
                 '摘要
-                line &= "," & Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_MEMO, num)
+                line &= "," & CsvField(Session.dh.GetValue(ResourceDeclareKey.ALLOCATION_LINK_MEMO, num))
 
-                ' Values are joined without quoting, so a comma inside a code or memo moves every
-                ' later column.
                 Session.cfh.WriteData(line)
 
             Next
@@ -147,11 +146,22 @@ Public Class ObcAllocationHandler
             Session.cfh.CloseFile()
 
         Catch ex As Exception
-            ' Callers get only False; the exception itself is not kept.
+            ' Callers get only False; the exception itself is not kept. An opened file is closed.
+            If opened Then Session.cfh.CloseFile()
             Return False
         End Try
 
         Return True
+    End Function
+
+    ''' <summary>
+    ''' A value with a comma or a double quote is put in double quotes, its own quotes doubled.
+    ''' </summary>
+    Private Shared Function CsvField(ByVal value As String) As String
+        If value.IndexOfAny(New Char() {","c, """"c}) = -1 Then
+            Return value
+        End If
+        Return """" & value.Replace("""", """""") & """"
     End Function
 
 End Class

@@ -35,6 +35,13 @@ Public Class AllocationTests
         Assert.Equal("750", Session.dh.GetValue("allocation/result/left_amount", 2))
         Assert.Equal("D1", Session.dh.GetValue("allocation/result/left_department_code", 2))
         Assert.Equal("2026/12/16", Session.dh.GetValue("allocation/result/journal_date", 2))
+
+        ' A later run over fewer projects leaves none of the earlier run's rows behind.
+        oah.InitializeAllocation()
+        oah.SetSandardValue("P3", "D1", 5)
+        Assert.True(Allocate(oah, "D1", 1000))
+        Assert.Equal(2, Session.dh.GetNum("allocation/result/journal_date"))
+        Assert.Equal("1000", Session.dh.GetValue("allocation/result/left_amount", 1))
     End Sub
 
     <Fact>
@@ -50,6 +57,7 @@ Public Class AllocationTests
         Assert.Equal("2500", Session.dh.GetValue("allocation/output/result_value", 0))
         Assert.Equal("5001", Session.dh.GetValue("allocation/output/result_value", 1))
         Assert.Equal("2500", Session.dh.GetValue("allocation/output/result_value", 2))
+        Assert.Equal(0.29, CommonLibrary.ToRoundDown(0.29, 2))
     End Sub
 
     <Fact>

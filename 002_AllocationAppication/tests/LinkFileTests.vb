@@ -17,13 +17,17 @@ Public Class LinkFileTests
         Session.dh.SetValue("allocation/link/left_department_code", 1, "D1")
         Session.dh.SetValue("allocation/link/left_item_code", 1, "6100")
         Session.dh.SetValue("allocation/link/left_amount", 1, "1000")
+        Session.dh.SetValue("allocation/link/journal_date", 2, "2026/12/16")
+        Session.dh.SetValue("allocation/link/memo", 2, "Rent, ""March""")
 
         Dim oah As New ObcAllocationHandler
         oah.SetFilePath(folder & Path.DirectorySeparatorChar)
         Assert.True(oah.SendData())
 
-        Dim lines As String() = File.ReadAllLines(Directory.GetFiles(folder, "result_*.csv").Single())
-        Assert.Equal(2, lines.Length)
+        Dim link_file As String = Directory.GetFiles(folder, "result_*.csv").Single()
+        Assert.Matches("result_\d{14}\.csv$", link_file)
+        Dim lines As String() = File.ReadAllLines(link_file)
+        Assert.Equal(3, lines.Length)
         Dim credit As String() = lines(0).Split(","c)
         Dim debit As String() = lines(1).Split(","c)
         Assert.Equal(29, credit.Length)
@@ -34,6 +38,7 @@ Public Class LinkFileTests
         Assert.Equal("", debit(0))
         Assert.Equal({"D1", "6100", "", "1000"}, debit.Skip(8).Take(4))
         Assert.Equal("P1", debit(24))
+        Assert.EndsWith(",""Rent, """"March""""""", lines(2))
     End Sub
 
 End Class

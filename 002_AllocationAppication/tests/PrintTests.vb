@@ -83,6 +83,10 @@ Public Class PrintTests
             Return GetDateTimeFormatString(style, d)
         End Function
 
+        Public Function Edit(ByVal value As String, ByVal format As String) As String
+            Return EditValue(value, format)
+        End Function
+
         Public Function PageText(ByVal style As Integer, ByVal page As Integer) As String
             _page_cnt = page
             Return GetPageFormatString(style)
@@ -99,6 +103,9 @@ Public Class PrintTests
         Assert.Equal("", p.DateText(PrintHandler.DATE_STYLE_NODATETIME, d))
         Assert.Equal("4", p.PageText(PrintHandler.PAGE_STYLE_PAGE_ONLY, 4))
         Assert.Equal("", p.PageText(PrintHandler.PAGE_STYLE_NO_PAGE, 4))
+        Assert.Equal("123,456,789", p.Edit("123456789", "#,##0"))
+        Assert.Equal("1.5", p.Edit("1.5", "0.0"))
+        Assert.Equal("2026/12/16", p.Edit("2026-12-16", "yyyy/MM/dd"))
     End Sub
 
 End Class

@@ -1,8 +1,7 @@
 ' Stand-in for the commercial ExcelCreator component, which no package registry serves.
 ' It has only the members PrintHandler calls and hands the real work on to NPOI, reading the
-' template .xls and writing the book out. Addresses are A1-style ("B7", "A0:ax68", any case);
-' row 0 is the row just above row 1, which does not exist. "**NAME" stands for every cell
-' whose text is that marker.
+' template .xls and writing the book out. Addresses are A1-style ("B7", "A1:ax68", any case),
+' rows from 1. "**NAME" stands for every cell whose text is that marker.
 Imports System.IO
 Imports System.Text.RegularExpressions
 Imports NPOI.HSSF.UserModel
@@ -59,14 +58,14 @@ Public Class XlsCreator
             Next
             Return found
         End If
-        Dim m As Match = Regex.Match(address, "^([A-Za-z]+)(\d+)(?::([A-Za-z]+)(\d+))?$")
+        Dim m As Match = Regex.Match(address, "^([A-Za-z]+)([1-9]\d*)(?::([A-Za-z]+)([1-9]\d*))?$")
         If Not m.Success Then Throw New ArgumentException("Bad cell address: " & address)
         Dim range As New XlsCell(Me)
         range.Top = CInt(m.Groups(2).Value) - 1
         range.Left = ColumnIndex(m.Groups(1).Value)
         range.Bottom = If(m.Groups(4).Success, CInt(m.Groups(4).Value) - 1, range.Top)
         range.Right = If(m.Groups(3).Success, ColumnIndex(m.Groups(3).Value), range.Left)
-        For r As Integer = Math.Max(range.Top, 0) To range.Bottom
+        For r As Integer = range.Top To range.Bottom
             For c As Integer = range.Left To range.Right
                 range.Places.Add(New Integer() {r, c})
             Next

@@ -6,14 +6,14 @@ Public Class CSVFileHandler
     Private reader As StreamReader
     Private writer As StreamWriter
     ''' <summary>
-    ''' is_peek and _mode are Shared, so every instance shares them; opening a second file changes
-    ''' the mode that CloseFile uses for the first.
+    ''' Each handler keeps its own end-of-data flag and mode, so a reader and a writer can be open
+    ''' at once.
     ''' </summary>
-    Public Shared is_peek As Boolean
+    Public is_peek As Boolean
     Public Const CSV_MODE_READ As Integer = 1
     Public Const CSV_MODE_WRITE As Integer = 2
     ' 開いているモードの記録用
-    Public Shared _mode As Integer
+    Public _mode As Integer
 
     Public Function OpenFile(ByVal path As String, ByVal mode As Integer) As Boolean
         ' The end-of-data flag is reset on every open.
@@ -26,6 +26,7 @@ Public Class CSVFileHandler
                 ' True appends to an existing file; a missing file is created.
                 writer = New System.IO.StreamWriter(path, True, System.Text.Encoding.Default)
         End Select
+        Return True
     End Function
 
     Public Sub SetSessionPoint(ByVal key As String, ByVal point As Integer)
@@ -89,16 +90,15 @@ Public Class CSVFileHandler
             ' シングルクォーテーションで区切り始めた場合は途中での切り替えがないものとして処理
             Select Case first_delimiter
                 Case "'"
-                    ' Splits on "','" into at most 4 parts, with the rest kept in the fourth. The
-                    ' outer quotes stay, so "'a','b','c'" gives "'a", "b", "c'".
-                    array_data = target_data.Split(New String() {"','"}, 4, StringSplitOptions.None)
+                    ' The outer quotes are dropped, then the line splits on "','" into at most 4
+                    ' parts, with the rest kept in the fourth: "'a','b','c'" gives "a", "b", "c".
+                    array_data = Mid(target_data, 2, data_len - 2).Split(New String() {"','"}, 4, StringSplitOptions.None)
                 Case """"
-                    ' Splits on every comma, including commas inside quotes.
-                    array_data = target_data.Split(",")
+                    ' Splits on the commas outside quotes.
+                    array_data = System.Text.RegularExpressions.Regex.Split(target_data, ",(?=(?:[^""]*""[^""]*"")*[^""]*$)")
                     For i = 0 To array_data.Length - 1
-                        ' Fields longer than 2 characters lose their first and last character; a
-                        ' 2-character field such as "" keeps both.
-                        If array_data(i).Length > 2 Then
+                        ' A field in quotes loses them, so "" becomes empty.
+                        If array_data(i).Length >= 2 And array_data(i).StartsWith("""") And array_data(i).EndsWith("""") Then
                             'ダブルクォーテーション除去処理
                             array_data(i) = Strings.Left(array_data(i), array_data(i).Length - 1)
                             array_data(i) = Strings.Right(array_data(i), array_data(i).Length - 1)

@@ -53,9 +53,10 @@ Public Class CommonLibrary
     ''' <remarks>http://q.hatena.ne.jp/1306245763</remarks>
     Public Shared Function ToRoundDown(ByVal dValue As Double, ByVal iDigits As Integer) As Double
         ' Truncates toward zero: ToRoundDown(1.239, 2) = Floor(123.9) / 100 = 1.23, and -1.239
-        ' gives Ceiling(-123.9) / 100 = -1.23.
-        Dim dCoef As Double = 10 ^ iDigits
-        Return If(dValue > 0, Math.Floor(dValue * dCoef), Math.Ceiling(dValue * dCoef)) / dCoef
+        ' gives Ceiling(-123.9) / 100 = -1.23. Decimal keeps 0.29 * 100 at 29, where Double gives
+        ' 28.999999999999996.
+        Dim dCoef As Decimal = CDec(10 ^ iDigits)
+        Return If(dValue > 0, Math.Floor(CDec(dValue) * dCoef), Math.Ceiling(CDec(dValue) * dCoef)) / dCoef
     End Function
 
 End Class

@@ -42,9 +42,10 @@ Public Class DataHandler
 
     Public Function SearchKeyNumber(ByVal l_key As String) As Long
         Dim strkey As Object
-        ' Returns 0 when l_key is absent, the same as a match at position 0.
+        ' Returns -1 when l_key is absent.
         Dim no As Long = -1
 
+        SearchKeyNumber = -1
         Try
             For Each strkey In Keys
                 no += 1
@@ -63,10 +64,11 @@ Public Class DataHandler
         Dim val As Object
         Dim no As Long = -1
 
+        SearchValue = -1
         Try
             For Each val In Values
                 no += 1
-                If val.ToString.Equals(l_key) Then
+                If val.ToString.Equals(CStr(l_value)) Then
                     SearchValue = no
                     Exit Function
                 End If

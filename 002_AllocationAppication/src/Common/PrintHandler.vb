@@ -708,11 +708,11 @@ Public Class PrintHandler
         Dim i As Integer
         Dim cell_point_s As String
         ' 1ページ目の書式を２ページ目以降にコピー
-        Dim cell_point As String = "A0:" & Trim(_data.GetValue("get_print_define/page_max_digit", 0)) & _max_page_row.ToString
+        Dim cell_point As String = "A1:" & Trim(_data.GetValue("get_print_define/page_max_digit", 0)) & _max_page_row.ToString
         Dim row_s As Integer
-        ' For example, page_max_row 40 and _doc_start_row 80 copy the block A0:<max column>40 to
-        ' A80:<max column>120.
-        cell_point_s = "A" & _doc_start_row & ":" & Trim(_data.GetValue("get_print_define/page_max_digit", 0)) & (_doc_start_row + _max_page_row)
+        ' For example, page_max_row 40 and _doc_start_row 80 copy the block A1:<max column>40 to
+        ' A81:<max column>120.
+        cell_point_s = "A" & (_doc_start_row + 1) & ":" & Trim(_data.GetValue("get_print_define/page_max_digit", 0)) & (_doc_start_row + _max_page_row)
         _xlsCrt.Cell(cell_point).Copy()
         _xlsCrt.Cell(cell_point_s).Paste()
         row_s = _doc_start_row + 1
@@ -774,16 +774,14 @@ Public Class PrintHandler
     ''' <returns></returns>
     ''' <remarks></remarks>
     Protected Function EditValue(ByVal val As String, ByVal format_str As String) As String
-        ' The value is parsed as Single, which keeps about 7 significant digits. An empty format
+        ' The value is parsed as Double, which keeps 15 significant digits. An empty format
         ' leaves the value unchanged.
         If IsNumeric(val) Then
             If format_str.Length Then
-                val = Single.Parse(val.ToString()).ToString(Trim(format_str))
+                val = Double.Parse(val.ToString()).ToString(Trim(format_str))
             End If
-        End If
-        ' Tested after number formatting, so a formatted number that reads as a date is formatted
-        ' again.
-        If IsDate(val) Then
+        ' Only a value that is not a number is formatted as a date.
+        ElseIf IsDate(val) Then
             If format_str.Length Then
                 Dim d As System.DateTime = DateTime.Parse(val)
                 val = d.ToString(format_str)
