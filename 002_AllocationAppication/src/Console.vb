@@ -37,8 +37,9 @@ Public Class Console
     End Sub
 
     Private Sub cmdImportProject_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdImportProject.Click
-        ofd.ShowDialog()
-        import_file_project.Text = ofd.FileName()
+        If ofd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            import_file_project.Text = ofd.FileName()
+        End If
     End Sub
 
 
@@ -51,18 +52,21 @@ Public Class Console
 #End Region
 
     Private Sub cmdInportEmployee_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdInportEmployee.Click
-        ofd.ShowDialog()
-        import_file_employee.Text = ofd.FileName()
+        If ofd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            import_file_employee.Text = ofd.FileName()
+        End If
     End Sub
 
     Private Sub cmdImportWork_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdImportWork.Click
-        ofd.ShowDialog()
-        import_file_work.Text = ofd.FileName()
+        If ofd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            import_file_work.Text = ofd.FileName()
+        End If
     End Sub
 
     Private Sub cmdExportAllocation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdExportAllocation.Click
-        fbd.ShowDialog()
-        export_folder_allocation.Text = fbd.SelectedPath()
+        If fbd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            export_folder_allocation.Text = fbd.SelectedPath()
+        End If
     End Sub
 
     Private Sub cmdAllocation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAllocation.Click
@@ -94,6 +98,8 @@ Public Class Console
                 ' AllocationType is assigned before this call, so the engine is initialised for
                 ' type 1.
                 oah.InitializeAllocation()   '配賦エンジン(Year)を初期化する
+                ' Link rows of an earlier run are dropped, so only this run's rows are printed.
+                Session.dh.Clear("allocation/link")
                 oah.AllocationDate = allocation_date.Text
 
                 '直課の集計
@@ -197,7 +203,7 @@ Public Class Console
                 Session.ph.SetDetailSettings("1", "allocation/link/journal_date", "A", 0, 23, "")
 
                 ' 出力ファイル名を設定する
-                Session.ph.OutPutFileName = export_folder_allocation.Text + "\result_" + Format(Now, "yyyyMMddhhmm") + ".xls"
+                Session.ph.OutPutFileName = export_folder_allocation.Text + "\result_" + Format(Now, "yyyyMMddHHmm") + ".xls"
 
                 ' テンプレートファイルの設定
                 Session.ph.TemplateFileName = System.Configuration.ConfigurationSettings.AppSettings("template_file")
@@ -342,46 +348,62 @@ Public Class Console
         status.Text = message
     End Sub
 
-    Private Sub cmdImportWorkChange2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdImportWork2.Click
-        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        Me.Enabled = False
-
-        ClearMessage()
-
-        '入力チェック
-        If import_file_work.Text.Equals("") Then
-            ShowMessage("勤怠データファイルが指定されていません")
-        Else                               '○読込処理
-            '表示データを削除
-            Session.dh.Clear("work_time")
-
-            'ファイルの読込設定
-            Session.alh.ClearFileProperty()
-            ' Each position maps one field of the file to a data path. The attribute rows at 327
-            ' list the same fields in the same order.
-            Session.alh.SetFileProperty(1, "work_time/project_code")
-            Session.alh.SetFileProperty(2, "work_time/employee_code")
-            Session.alh.SetFileProperty(3, "work_time/department_code")
-            Session.alh.SetFileProperty(4, "work_time/time")
-
-            'ファイルの読込み
-            Session.alh.ReadFile(import_file_work.Text)
-
-            ' The attribute rows record the field names by index (0–3), in the order of the file
-            ' properties above.
-            Session.dh.SetValue("work_time/attribute", 0, "project_code")
-            Session.dh.SetValue("work_time/attribute", 1, "employee_code")
-            Session.dh.SetValue("work_time/attribute", 2, "department_code")
-            Session.dh.SetValue("work_time/attribute", 3, "time")
-
-            'データグリッドに表示
-            work_grid.DataSource = Session.dh.GetDataView("work_time")
-            ' The flag is set only after ReadFile returns, and the allocation run checks it before
-            ' starting.
-            Session.dh.SetValue("import_or_not/work_time", 0, "true")
+    ''' <summary>
+    ''' ReadFile keeps a failure as error code 999; it is raised here for the import's Catch.
+    ''' </summary>
+    Private Sub ReadImportFile(ByVal file_path As String)
+        Session.dh.SetValue("error/error_code", 0, "")
+        Session.alh.ReadFile(file_path)
+        If Session.dh.GetValue("error/error_code", 0).Equals("999") Then
+            Throw New System.IO.IOException(Session.dh.GetValue("error/error_message", 0))
         End If
-        Me.Enabled = True
-        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+    End Sub
+
+    Private Sub cmdImportWorkChange2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdImportWork2.Click
+        Try
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+            Me.Enabled = False
+
+            ClearMessage()
+
+            '入力チェック
+            If import_file_work.Text.Equals("") Then
+                ShowMessage("勤怠データファイルが指定されていません")
+            Else                               '○読込処理
+                '表示データを削除
+                Session.dh.Clear("work_time")
+
+                'ファイルの読込設定
+                Session.alh.ClearFileProperty()
+                ' Each position maps one field of the file to a data path. The attribute rows at 327
+                ' list the same fields in the same order.
+                Session.alh.SetFileProperty(1, "work_time/project_code")
+                Session.alh.SetFileProperty(2, "work_time/employee_code")
+                Session.alh.SetFileProperty(3, "work_time/department_code")
+                Session.alh.SetFileProperty(4, "work_time/time")
+
+                'ファイルの読込み
+                ReadImportFile(import_file_work.Text)
+
+                ' The attribute rows record the field names by index (0–3), in the order of the file
+                ' properties above.
+                Session.dh.SetValue("work_time/attribute", 0, "project_code")
+                Session.dh.SetValue("work_time/attribute", 1, "employee_code")
+                Session.dh.SetValue("work_time/attribute", 2, "department_code")
+                Session.dh.SetValue("work_time/attribute", 3, "time")
+
+                'データグリッドに表示
+                work_grid.DataSource = Session.dh.GetDataView("work_time")
+                ' The flag is set only after ReadFile returns, and the allocation run checks it before
+                ' starting.
+                Session.dh.SetValue("import_or_not/work_time", 0, "true")
+            End If
+        Catch ex As System.Exception
+            ShowMessage(ex.Message)
+        Finally
+            Me.Enabled = True
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        End Try
     End Sub
 
     Private Sub cmdImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdImport.Click
@@ -395,7 +417,10 @@ Public Class Console
                 ShowMessage("プロジェクトデータファイルが指定されていません")
             Else                               '○読込処理
                 '表示データを削除
-                Session.dh.Clear("project")
+                ' Clear removes every key containing its text; the "/" spares the timesheet's and
+                ' the allocation's project_code keys.
+                Session.dh.Clear("project/")
+                Session.dh.Clear("import_or_not/project")
 
                 'ファイルの読込設定
                 Session.alh.ClearFileProperty()
@@ -405,18 +430,19 @@ Public Class Console
                 Session.alh.SetFileProperty(3, "project/project_name")
 
                 'ファイルの読込み
-                Session.alh.ReadFile(import_file_project.Text)
+                ReadImportFile(import_file_project.Text)
 
                 Session.dh.SetValue("project/attribute", 0, "project_code")
                 Session.dh.SetValue("project/attribute", 1, "project_name")
 
                 'データグリッドに表示
                 project_grid.DataSource = Session.dh.GetDataView("project")
-                ' If ReadFile throws, control goes to the Catch block before this line, so the
+                ' If the read fails, control goes to the Catch block before this line, so the
                 ' flag is not set by this attempt.
                 Session.dh.SetValue("import_or_not/project", 0, "true")
             End If
         Catch ex As System.Exception
+            ShowMessage(ex.Message)
         Finally
             Me.Enabled = True
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
@@ -424,122 +450,141 @@ Public Class Console
     End Sub
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        Me.Enabled = False
-        ClearMessage()
+        Try
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+            Me.Enabled = False
+            ClearMessage()
 
-        '入力チェック
-        If import_file_employee.Text.Equals("") Then
-            ShowMessage("従業員データファイルが指定されていません")
-        Else                               '○読込処理
-            '表示データを削除
-            Session.dh.Clear("employee")
+            '入力チェック
+            If import_file_employee.Text.Equals("") Then
+                ShowMessage("従業員データファイルが指定されていません")
+            Else                               '○読込処理
+                '表示データを削除
+                ' The "/" spares the timesheet's and the labour overhead's employee_code keys.
+                Session.dh.Clear("employee/")
+                Session.dh.Clear("import_or_not/employee")
 
-            'ファイルの読込設定
-            Session.alh.ClearFileProperty()
-            ' The employee department code read here is what GetDepartmentCodeFromEmployeeCode
-            ' returns for labour overhead.
-            Session.alh.SetFileProperty(1, "employee/employee_code")
-            Session.alh.SetFileProperty(2, "employee/employee_name")
-            Session.alh.SetFileProperty(3, "employee/department_code")
+                'ファイルの読込設定
+                Session.alh.ClearFileProperty()
+                ' The employee department code read here is what GetDepartmentCodeFromEmployeeCode
+                ' returns for labour overhead.
+                Session.alh.SetFileProperty(1, "employee/employee_code")
+                Session.alh.SetFileProperty(2, "employee/employee_name")
+                Session.alh.SetFileProperty(3, "employee/department_code")
 
-            'ファイルの読込み
-            Session.alh.ReadFile(import_file_employee.Text)
+                'ファイルの読込み
+                ReadImportFile(import_file_employee.Text)
 
-            Session.dh.SetValue("employee/attribute", 0, "employee_code")
-            Session.dh.SetValue("employee/attribute", 1, "employee_name")
-            Session.dh.SetValue("employee/attribute", 2, "department_code")
+                Session.dh.SetValue("employee/attribute", 0, "employee_code")
+                Session.dh.SetValue("employee/attribute", 1, "employee_name")
+                Session.dh.SetValue("employee/attribute", 2, "department_code")
 
-            'データグリッドに表示
-            employee_grid.DataSource = Session.dh.GetDataView("employee")
-            Session.dh.SetValue("import_or_not/employee", 0, "true")
-        End If
-        Me.Enabled = True
-        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+                'データグリッドに表示
+                employee_grid.DataSource = Session.dh.GetDataView("employee")
+                Session.dh.SetValue("import_or_not/employee", 0, "true")
+            End If
+        Catch ex As System.Exception
+            ShowMessage(ex.Message)
+        Finally
+            Me.Enabled = True
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        End Try
     End Sub
 
     Private Sub cmdImportOverheadDeparture_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdImportOverheadDeparture.Click
-        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        Me.Enabled = False
-        ClearMessage()
+        Try
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+            Me.Enabled = False
+            ClearMessage()
 
-        '入力チェック
-        If overhead_departure.Text.Equals("") Then
-            ShowMessage("部門間接費データファイルが指定されていません")
-        Else                               '○読込処理
-            '表示データを削除
-            Session.dh.Clear("overhead_department")
+            '入力チェック
+            If overhead_departure.Text.Equals("") Then
+                ShowMessage("部門間接費データファイルが指定されていません")
+            Else                               '○読込処理
+                '表示データを削除
+                Session.dh.Clear("overhead_department")
 
-            'ファイルの読込設定
-            Session.alh.ClearFileProperty()
-            ' Department codes read here are used as both the allocation department and the
-            ' standard key at 115–116.
-            Session.alh.SetFileProperty(1, "overhead_department/department_code")
-            Session.alh.SetFileProperty(2, "overhead_department/item_code")
-            Session.alh.SetFileProperty(3, "overhead_department/item_name")
-            Session.alh.SetFileProperty(4, "overhead_department/amount")
+                'ファイルの読込設定
+                Session.alh.ClearFileProperty()
+                ' Department codes read here are used as both the allocation department and the
+                ' standard key at 115–116.
+                Session.alh.SetFileProperty(1, "overhead_department/department_code")
+                Session.alh.SetFileProperty(2, "overhead_department/item_code")
+                Session.alh.SetFileProperty(3, "overhead_department/item_name")
+                Session.alh.SetFileProperty(4, "overhead_department/amount")
 
-            'ファイルの読込み
-            Session.alh.ReadFile(overhead_departure.Text)
+                'ファイルの読込み
+                ReadImportFile(overhead_departure.Text)
 
-            Session.dh.SetValue("overhead_department/attribute", 0, "department_code")
-            Session.dh.SetValue("overhead_department/attribute", 1, "item_code")
-            Session.dh.SetValue("overhead_department/attribute", 2, "item_name")
-            Session.dh.SetValue("overhead_department/attribute", 3, "amount")
+                Session.dh.SetValue("overhead_department/attribute", 0, "department_code")
+                Session.dh.SetValue("overhead_department/attribute", 1, "item_code")
+                Session.dh.SetValue("overhead_department/attribute", 2, "item_name")
+                Session.dh.SetValue("overhead_department/attribute", 3, "amount")
 
-            'データグリッドに表示
-            overhead_departur_grid.DataSource = Session.dh.GetDataView("overhead_department")
-            Session.dh.SetValue("import_or_not/overhead_department", 0, "true")
-        End If
-        Me.Enabled = True
-        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+                'データグリッドに表示
+                overhead_departur_grid.DataSource = Session.dh.GetDataView("overhead_department")
+                Session.dh.SetValue("import_or_not/overhead_department", 0, "true")
+            End If
+        Catch ex As System.Exception
+            ShowMessage(ex.Message)
+        Finally
+            Me.Enabled = True
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        End Try
     End Sub
 
     Private Sub cmdFileOverheadDeparture_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdFileOverheadDeparture.Click
-        ofd.ShowDialog()
-        overhead_departure.Text = ofd.FileName()
+        If ofd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            overhead_departure.Text = ofd.FileName()
+        End If
     End Sub
 
     Private Sub cmdFileOvrheadHR_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdFileOvrheadHR.Click
-        ofd.ShowDialog()
-        overhead_hr.Text = ofd.FileName()
+        If ofd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            overhead_hr.Text = ofd.FileName()
+        End If
     End Sub
 
     Private Sub cmdImportOverheadHR_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdImportOverheadHR.Click
-        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        Me.Enabled = False
-        ClearMessage()
+        Try
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+            Me.Enabled = False
+            ClearMessage()
 
-        '入力チェック
-        If overhead_hr.Text.Equals("") Then
-            ShowMessage("労務間接費データファイルが指定されていません")
-        Else                               '○読込処理
-            '表示データを削除
-            Session.dh.Clear("overhead_hr")
+            '入力チェック
+            If overhead_hr.Text.Equals("") Then
+                ShowMessage("労務間接費データファイルが指定されていません")
+            Else                               '○読込処理
+                '表示データを削除
+                Session.dh.Clear("overhead_hr")
 
-            'ファイルの読込設定
-            Session.alh.ClearFileProperty()
-            ' Employee codes here must match those in the employee and timesheet files for the
-            ' department lookup and the standard key to agree.
-            Session.alh.SetFileProperty(1, "overhead_hr/employee_code")
-            Session.alh.SetFileProperty(2, "overhead_hr/item_code")
-            Session.alh.SetFileProperty(3, "overhead_hr/item_name")
-            Session.alh.SetFileProperty(4, "overhead_hr/amount")
+                'ファイルの読込設定
+                Session.alh.ClearFileProperty()
+                ' Employee codes here must match those in the employee and timesheet files for the
+                ' department lookup and the standard key to agree.
+                Session.alh.SetFileProperty(1, "overhead_hr/employee_code")
+                Session.alh.SetFileProperty(2, "overhead_hr/item_code")
+                Session.alh.SetFileProperty(3, "overhead_hr/item_name")
+                Session.alh.SetFileProperty(4, "overhead_hr/amount")
 
-            'ファイルの読込み
-            Session.alh.ReadFile(overhead_hr.Text)
+                'ファイルの読込み
+                ReadImportFile(overhead_hr.Text)
 
-            Session.dh.SetValue("overhead_hr/attribute", 0, "employee_code")
-            Session.dh.SetValue("overhead_hr/attribute", 1, "item_code")
-            Session.dh.SetValue("overhead_hr/attribute", 2, "item_name")
-            Session.dh.SetValue("overhead_hr/attribute", 3, "amount")
+                Session.dh.SetValue("overhead_hr/attribute", 0, "employee_code")
+                Session.dh.SetValue("overhead_hr/attribute", 1, "item_code")
+                Session.dh.SetValue("overhead_hr/attribute", 2, "item_name")
+                Session.dh.SetValue("overhead_hr/attribute", 3, "amount")
 
-            'データグリッドに表示
-            overhead_hr_grid.DataSource = Session.dh.GetDataView("overhead_hr")
-            Session.dh.SetValue("import_or_not/overhead_hr", 0, "true")
-        End If
-        Me.Enabled = True
-        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+                'データグリッドに表示
+                overhead_hr_grid.DataSource = Session.dh.GetDataView("overhead_hr")
+                Session.dh.SetValue("import_or_not/overhead_hr", 0, "true")
+            End If
+        Catch ex As System.Exception
+            ShowMessage(ex.Message)
+        Finally
+            Me.Enabled = True
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        End Try
     End Sub
 
     Private Sub Console_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -35,13 +35,12 @@ Public Class FormHandler
         Select Case show_mode
             Case SHOW_MODE_MODAL
                 caller_form.ShowDialog()
+                ' A modal form is disposed after ShowDialog returns; a modeless form disposes
+                ' itself when it is closed.
+                caller_form.Dispose()
             Case SHOW_MODE_MODELESS
                 caller_form.Show()
         End Select
-
-        ' A modal form is disposed only after ShowDialog returns, but a modeless form is disposed
-        ' right after Show returns.
-        caller_form.Dispose()
 
     End Sub
 End Class
