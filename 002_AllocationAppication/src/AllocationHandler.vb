@@ -302,10 +302,9 @@ Public Class AllocationHandler
         Session.dh.Clear("csv_detail_import/parameter")
     End Sub
     ''' <summary>
-    ''' Errors are stored as code 999 instead of being thrown, so callers must check
-    ''' error/error_code.
+    ''' Errors are stored as code 999 instead of being thrown, and False is returned.
     ''' </summary>
-    Public Sub ReadFile(ByVal file_path As String)
+    Public Function ReadFile(ByVal file_path As String) As Boolean
         Try
             Session.cfh.OpenFile(file_path, 1)
             While Not Session.cfh.Peek
@@ -315,8 +314,10 @@ Public Class AllocationHandler
         Catch e As Exception
             Session.dh.SetValue("error/error_code", 0, 999)
             Session.dh.SetValue("error/error_message", 0, e.Message)
+            Return False
         End Try
-    End Sub
+        Return True
+    End Function
 #End Region
 
 #Region "DataHandler Wrapper処理"

@@ -349,12 +349,11 @@ Public Class Console
     End Sub
 
     ''' <summary>
-    ''' ReadFile keeps a failure as error code 999; it is raised here for the import's Catch.
+    ''' ReadFile returns False on failure instead of throwing; the failure is raised here for the
+    ''' import's Catch.
     ''' </summary>
     Private Sub ReadImportFile(ByVal file_path As String)
-        Session.dh.SetValue("error/error_code", 0, "")
-        Session.alh.ReadFile(file_path)
-        If Session.dh.GetValue("error/error_code", 0).Equals("999") Then
+        If Not Session.alh.ReadFile(file_path) Then
             Throw New System.IO.IOException(Session.dh.GetValue("error/error_message", 0))
         End If
     End Sub
