@@ -306,7 +306,7 @@ Public Class AllocationHandler
     ''' </summary>
     Public Function ReadFile(ByVal file_path As String) As Boolean
         Try
-            Session.cfh.OpenFile(file_path, 1)
+            Session.cfh.OpenFile(file_path, CSVFileHandler.CSV_MODE_READ)
             While Not Session.cfh.Peek
                 Session.cfh.ReadData()
             End While

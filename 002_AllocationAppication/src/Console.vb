@@ -94,9 +94,9 @@ Public Class Console
                 End If
 
                 '初期化処理
-                oah.AllocationType = 1
+                oah.AllocationType = AllocationHandler.ALLOCATION_TYPE_WORK_TIME
                 ' AllocationType is assigned before this call, so the engine is initialised for
-                ' type 1.
+                ' the work-time type.
                 oah.InitializeAllocation()   '配賦エンジン(Year)を初期化する
                 ' Link rows of an earlier run are dropped, so only this run's rows are printed.
                 Session.dh.Clear("allocation/link")
@@ -199,8 +199,8 @@ Public Class Console
                 ' must be assigned after both overhead loops have filled them.
                 Session.ph.data = Session.dh
                 ' 出力テンプレートの設定を行う
-                Session.ph.SetControlSettings("1", System.Configuration.ConfigurationSettings.AppSettings("template_file"), 5, 1, 6, 1, 62, 68, "ax", "")
-                Session.ph.SetDetailSettings("1", "allocation/link/journal_date", "A", 0, 23, "")
+                Session.ph.SetControlSettings("1", System.Configuration.ConfigurationSettings.AppSettings("template_file"), PrintHandler.DATE_STYLE_DATE2ANDTIMESLASH, PrintHandler.PAGE_STYLE_PAGE_ONLY, 6, 1, 62, 68, "ax", "")
+                Session.ph.SetDetailSettings("1", "allocation/link/journal_date", "A", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
 
                 ' 出力ファイル名を設定する
                 Session.ph.OutPutFileName = export_folder_allocation.Text + "\result_" + Format(Now, "yyyyMMddHHmm") + ".xls"
@@ -209,41 +209,41 @@ Public Class Console
                 Session.ph.TemplateFileName = System.Configuration.ConfigurationSettings.AppSettings("template_file")
 
                 'A列　計上日付
-                Session.ph.SetDetailSettings("1", "allocation/link/journal_date", "A", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/journal_date", "A", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'B列　プロジェクトコード
-                Session.ph.SetDetailSettings("1", "allocation/link/project_code", "B", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/project_code", "B", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'C列　プロジェクト名
-                Session.ph.SetDetailSettings("1", "allocation/link/project_name", "C", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/project_name", "C", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'D列　貸方部門コード
-                Session.ph.SetDetailSettings("1", "allocation/link/left_department_code", "D", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/left_department_code", "D", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'E列　貸方科目コード
-                Session.ph.SetDetailSettings("1", "allocation/link/left_item_code", "E", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/left_item_code", "E", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'F列　貸方科目名称
-                Session.ph.SetDetailSettings("1", "allocation/link/left_item_name", "F", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/left_item_name", "F", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'G列　貸方補助コード
-                Session.ph.SetDetailSettings("1", "allocation/link/left_support_code", "G", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/left_support_code", "G", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'H列　貸方補助名称
-                Session.ph.SetDetailSettings("1", "allocation/link/left_support_name", "H", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/left_support_name", "H", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'I列　貸方金額
-                Session.ph.SetDetailSettings("1", "allocation/link/left_amount", "I", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/left_amount", "I", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'J列　貸方消費税
-                Session.ph.SetDetailSettings("1", "allocation/link/left_tax", "J", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/left_tax", "J", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'K列　借方部門コード
-                Session.ph.SetDetailSettings("1", "allocation/link/right_department_code", "K", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/right_department_code", "K", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'L列　借方科目コード
-                Session.ph.SetDetailSettings("1", "allocation/link/right_item_code", "L", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/right_item_code", "L", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'M列　借方科目名称
-                Session.ph.SetDetailSettings("1", "allocation/link/right_item_name", "M", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/right_item_name", "M", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'N列　借方補助コード
-                Session.ph.SetDetailSettings("1", "allocation/link/right_support_code", "N", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/right_support_code", "N", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'O列　借方補助名称
-                Session.ph.SetDetailSettings("1", "allocation/link/right_support_name", "O", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/right_support_name", "O", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'P列　借方金額
-                Session.ph.SetDetailSettings("1", "allocation/link/right_amount", "P", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/right_amount", "P", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'Q列　借方消費税
-                Session.ph.SetDetailSettings("1", "allocation/link/right_tax", "Q", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/right_tax", "Q", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
                 'R列　摘要
-                Session.ph.SetDetailSettings("1", "allocation/link/memo", "R", 0, 23, "")
+                Session.ph.SetDetailSettings("1", "allocation/link/memo", "R", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
 
                 Call Session.ph.Print(True)
                 MsgBox("処理が正常に終了しました。", MsgBoxStyle.OkOnly)
@@ -601,7 +601,7 @@ Public Class Console
 
     Private Sub MenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem3.Click
         ' バージョン画面を起動する
-        Session.screen.ShowScreen(1, 1, Nothing)
+        Session.screen.ShowScreen(1, FormHandler.SHOW_MODE_MODAL, Nothing)
     End Sub
 
     ''' <summary>

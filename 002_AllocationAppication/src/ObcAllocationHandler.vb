@@ -1,4 +1,3 @@
-Imports System.IO
 Imports AllocationAppication.Common.CommonLibrary
 Imports AllocationAppication.Common
 
@@ -31,9 +30,9 @@ Public Class ObcAllocationHandler
     Public Overrides Function SendData() As Boolean
         Dim opened As Boolean = False
         Try
-            ' FileMode.Create is the handler's write mode; the name carries the time to the second.
+            ' The name carries the time to the second.
             opened = Session.cfh.OpenFile(Session.dh.GetValue(OBC_FILE_PATH_KEY, 0) & "result_" & _
-                Format(Now, "yyyyMMddHHmmss") & ".csv", FileMode.Create)
+                Format(Now, "yyyyMMddHHmmss") & ".csv", CSVFileHandler.CSV_MODE_WRITE)
 
             Dim num As Long
             ' Only the journal date key sets the row count. Every other link key is read at the

@@ -18,11 +18,11 @@ Public Class PrintTests
         Next
         Dim template As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "template.xls")
         Session.ph.data = Session.dh
-        Session.ph.SetControlSettings("1", template, 5, 1, 6, 1, loop_num, 68, "ax", break_key)
+        Session.ph.SetControlSettings("1", template, PrintHandler.DATE_STYLE_DATE2ANDTIMESLASH, PrintHandler.PAGE_STYLE_PAGE_ONLY, 6, 1, loop_num, 68, "ax", break_key)
         Session.ph.OutPutFileName = Path.Combine(Path.GetTempPath(), "result_" & Guid.NewGuid().ToString() & ".xls")
         Session.ph.TemplateFileName = template
         For i As Integer = 0 To Columns.Length - 1
-            Session.ph.SetDetailSettings("1", "allocation/link/" & Columns(i), ChrW(AscW("A"c) + i), 0, 23, "")
+            Session.ph.SetDetailSettings("1", "allocation/link/" & Columns(i), ChrW(AscW("A"c) + i), 0, PrintHandler.ALLIGNMENT_RIGHT, "")
         Next
         Using stream As New FileStream(Session.ph.Print(False), FileMode.Open, FileAccess.Read)
             Return New HSSFWorkbook(stream).GetSheetAt(0)
@@ -69,8 +69,8 @@ Public Class PrintTests
         Session.dh.SetValue("allocation/link/journal_date", 0, "")
         Session.dh.Clear("allocation/link")
         Session.ph.data = Session.dh
-        Session.ph.SetControlSettings("1", "template.xls", 5, 1, 6, 1, 62, 68, "ax", "")
-        Session.ph.SetDetailSettings("1", "allocation/link/journal_date", "A", 0, 23, "")
+        Session.ph.SetControlSettings("1", "template.xls", PrintHandler.DATE_STYLE_DATE2ANDTIMESLASH, PrintHandler.PAGE_STYLE_PAGE_ONLY, 6, 1, 62, 68, "ax", "")
+        Session.ph.SetDetailSettings("1", "allocation/link/journal_date", "A", 0, PrintHandler.ALLIGNMENT_RIGHT, "")
 
         Assert.Null(Session.ph.Print(False))
         Assert.Equal("1", Session.dh.GetValue("error/error_code", 0))
