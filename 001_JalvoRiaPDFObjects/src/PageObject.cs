@@ -48,8 +48,8 @@ namespace JalvoRia.PDF.Objects
 					// inherited one.
 					m_Dictionary["MediaBox"] = a = new ArrayObject(0f, 0f, 0f, 0f);
 				}
-				a.Values[2] = (float)value.Width;
-				a.Values[3] = (float)value.Height;
+				a.Values[2] = value.Width;
+				a.Values[3] = value.Height;
 			}
 		}
 

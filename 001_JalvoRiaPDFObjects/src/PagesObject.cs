@@ -44,8 +44,8 @@ namespace JalvoRia.PDF.Objects
 			set
 			{
 				ArrayObject a = (ArrayObject)m_Dictionary["MediaBox"];
-				a.Values[2] = (float)value.Width;
-				a.Values[3] = (float)value.Height;
+				a.Values[2] = value.Width;
+				a.Values[3] = value.Height;
 			}
 		}
 

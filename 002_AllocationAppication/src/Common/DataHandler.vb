@@ -112,7 +112,7 @@ Public Class DataHandler
                 s_no += 1
                 ' Matches l_key anywhere in the key, so "" matches every key.
                 If InStr(strkey.ToString, l_key) Then
-                    al.Add(CStr(strkey.ToString))
+                    al.Add(strkey.ToString)
                 End If
             Next
             GetKeys = al

@@ -409,7 +409,7 @@ Public Class PrintHandler
                 If base_key.Equals(String.Empty) Then
                     ' The first layout row's field decides the record count. Its number of entries
                     ' in data is how many records are printed.
-                    base_key = Trim(_data.GetValue("get_print_define/parameter", loop_counter).ToString())
+                    base_key = Trim(_data.GetValue("get_print_define/parameter", loop_counter))
                 End If
                 ' H/D区分を取得
                 h_d = _data.GetValue("get_print_define/data_type", loop_counter).ToUpper()
@@ -554,7 +554,7 @@ Public Class PrintHandler
             detail_pos = GetDetailPos(print_col, print_row)
 
             cell = _xlsCrt.Cell(detail_pos)
-            cell.Attr.PosHorz = CType(CInt(Trim(CStr(alignment))), ExcelCreator.xlPosHorz)
+            cell.Attr.PosHorz = CType(alignment, ExcelCreator.xlPosHorz)
             cell.Value = EditValue(_data.GetValue(Trim(item), row_no), format_string)
             cell = Nothing
         Next
@@ -778,7 +778,7 @@ Public Class PrintHandler
         ' leaves the value unchanged.
         If IsNumeric(val) Then
             If format_str.Length Then
-                val = Double.Parse(val.ToString()).ToString(Trim(format_str))
+                val = Double.Parse(val).ToString(Trim(format_str))
             End If
         ' Only a value that is not a number is formatted as a date.
         ElseIf IsDate(val) Then
