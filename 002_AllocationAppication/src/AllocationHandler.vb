@@ -111,11 +111,10 @@ Public Class AllocationHandler
     End Function
     Private Function SummaryStandardValue() As Boolean
         Try
-            Dim i As Long, Aisle As Long
+            Dim i As Long
             Dim flag As Boolean
             Dim small_project(0) As String
             Dim small_project_total As Double
-            Aisle = 0
             i = 0
             ' Collect distinct project codes in first-seen order.
             For p As Long = 0 To Session.dh.GetNum("allocation/input/project_code") - 1
@@ -137,7 +136,6 @@ Public Class AllocationHandler
                     small_project(small_project.Length - 1) = Session.dh.GetValue("allocation/input/project_code", p)
                 End If
             Next
-            Aisle = 0
             i = 0
             ' Output index s matches small_project(s). With no input rows, one row with no code
             ' and sum 0 is written, and the calculation then rejects it.
@@ -177,7 +175,7 @@ Public Class AllocationHandler
         Try
             Dim i As Long
             Dim deta_sum As Double, Payment As Double, Summerize As Double, PaymentTotal As Double
-            Dim OverhedValue As Double, ResidualValue As Double, PaymentValue As Double, PercentValue As Double
+            Dim ResidualValue As Double, PaymentValue As Double, PercentValue As Double
             Dim LargeIndex As Long, LargeValue As Double
             Summerize = Session.dh.GetValue("allocation/overhead", 0)
             ResidualValue = Summerize

@@ -1,5 +1,4 @@
 Public Class FormHandler
-    Dim hw As Integer = 0
     ' スクリーン＝フォームのこと
     ' スクリーンコードとスクリーンバージョンにより別のスクリーンが呼び出せるようにしたかったがあきらめた
 

@@ -104,12 +104,10 @@ Public Class DataHandler
 
     Public Function GetKeys(ByVal l_key As String) As ArrayList
         Dim strkey As Object
-        Dim s_no As Long = -1
         Dim al As ArrayList = New ArrayList()
 
         Try
             For Each strkey In Keys
-                s_no += 1
                 ' Matches l_key anywhere in the key, so "" matches every key.
                 If InStr(strkey.ToString, l_key) Then
                     al.Add(strkey.ToString)

@@ -77,7 +77,6 @@ Public Class DataSetHandler
         Dim value As Object
         Dim value_str As String
         Dim temp As String
-        Dim each_keys As ArrayList
         Dim data_set As DataSet = New DataSet
         Dim data_row As DataRow
         Dim data_table As DataTable = New DataTable
@@ -120,18 +119,18 @@ Public Class DataSetHandler
 
     Public Function GetKeySet(ByVal key As String) As ArrayList
         Dim no As Long
-        Dim key_yyy As String
+        Dim each_key As String
         Dim key_set As ArrayList = New ArrayList
 
 
         For no = 0 To GetCount() - 1
-            key_yyy = GetKey(no)
+            each_key = GetKey(no)
             ' Yields the bare name of keys containing key that have at most one "/" and an index
             ' of [0], so "grp/name[0]" gives "name".
-            If InStr(key_yyy, key) <> 0 Then
-                key_yyy = GetFirstKey(key_yyy)
-                If Not key_yyy.Equals("") Then
-                    key_set.Add(key_yyy)
+            If InStr(each_key, key) <> 0 Then
+                each_key = GetFirstKey(each_key)
+                If Not each_key.Equals("") Then
+                    key_set.Add(each_key)
                 End If
             End If
         Next
