@@ -152,17 +152,17 @@ namespace JalvoRia.PDF.Objects
 				int idx = 0;
 				for (char i = f; i <= l; i++)
 				{
-					int gidx = hmtx.GetWidth(cmap.GetGlyphIndex(i));
-					if (gidx == -1)
+					int width = hmtx.GetWidth(cmap.GetGlyphIndex(i));
+					if (width == -1)
 					{
-						gidx = maxWidth;
+						width = maxWidth;
 					}
 					else
 					{
-						gidx = gidx * 1000 / unit;
+						width = width * 1000 / unit;
 					}
 
-					widths[idx++] = gidx;
+					widths[idx++] = width;
 				}
 				m_Dictionary["Widths"] = widths;
 			}
@@ -175,15 +175,15 @@ namespace JalvoRia.PDF.Objects
 				{
 					// The high 16 bits of the stored value hold the index returned by the
 					// descriptor, the low 16 bits the raw glyph index.
-					int page = (int)((uint)m_UseChars[c] >> 16);
-					Object o = used[page];
+					int cid = (int)((uint)m_UseChars[c] >> 16);
+					Object o = used[cid];
 					if (o != null)
 					{
 						m_UseChars.Remove((char)o);
 					}
 					else
 					{
-						used.Add(page, c);
+						used.Add(cid, c);
 					}
 				}
 
@@ -261,7 +261,7 @@ namespace JalvoRia.PDF.Objects
 		public int GetGlyphIndex(char c, out int gidx)
 		{
 			gidx = -1;
-			int page = -1;
+			int cid = -1;
 
 			Object o = m_UseChars[c];
 			if (o == null)
@@ -270,20 +270,20 @@ namespace JalvoRia.PDF.Objects
 				// it is encoded with.
 				if (!m_StandardFont || (c >= ' ' && c <= 255))
 				{
-					page = m_CIDFontType2.GetGlyphIndex(c, out gidx);
-					if (page != -1)
+					cid = m_CIDFontType2.GetGlyphIndex(c, out gidx);
+					if (cid != -1)
 					{
-						m_UseChars.Add(c, (uint)(page << 16 | gidx));
+						m_UseChars.Add(c, (uint)(cid << 16 | gidx));
 					}
 				}
 			}
 			else
 			{
-				page = (int)((uint)o >> 16);
+				cid = (int)((uint)o >> 16);
 				gidx = (int)(uint)o & 0xFFFF;
 			}
 
-			return page;
+			return cid;
 		}
 
 		/// <summary>
@@ -683,7 +683,7 @@ namespace JalvoRia.PDF.Objects
 							// Unicodeの特殊な場合を除外
 							if (c < 0x2000 || c > 0x200A)
 							{
-								// gblyf が 0 だと emboss されないので。
+								// glyf が 0 だと emboss されないので。
 								if (m_FontReader.loca.glyphDataOffset(gidx + 1)
 									- m_FontReader.loca.glyphDataOffset(gidx) == 0)
 								{
