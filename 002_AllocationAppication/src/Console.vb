@@ -151,7 +151,7 @@ Public Class Console
                 '配賦基準を設定 基準はプロジェクトと社員コード 値は時間を集計
                 For i = 0 To Session.dh.GetNum("work_time/project_code") - 1
                     ' The second pass keys the standard by project and employee code, matching the
-                    ' employee_code used as the standard for labour overhead at 148.
+                    ' employee_code used as the standard for labour overhead below.
                     status.Text = "配賦基準データの設定を行っています･･･" + CStr(i + 1) + "件目を処理中･･･"
                     If Session.dh.GetValue("work_time/time", i).Equals("") Then
                         value = 0
@@ -374,7 +374,7 @@ Public Class Console
 
                 'ファイルの読込設定
                 Session.alh.ClearFileProperty()
-                ' Each position maps one field of the file to a data path. The attribute rows at 327
+                ' Each position maps one field of the file to a data path. The attribute rows below
                 ' list the same fields in the same order.
                 Session.alh.SetFileProperty(1, "work_time/project_code")
                 Session.alh.SetFileProperty(2, "work_time/employee_code")
@@ -506,7 +506,7 @@ Public Class Console
                 'ファイルの読込設定
                 Session.alh.ClearFileProperty()
                 ' Department codes read here are used as both the allocation department and the
-                ' standard key at 115–116.
+                ' standard key when the allocation runs.
                 Session.alh.SetFileProperty(1, "overhead_department/department_code")
                 Session.alh.SetFileProperty(2, "overhead_department/item_code")
                 Session.alh.SetFileProperty(3, "overhead_department/item_name")
