@@ -58,8 +58,8 @@ namespace JalvoRia.PDF.Objects
 
 			// Metrics are scaled to 1000 units per em, e.g. ascent 1854 with unitsPerEm 2048 gives
 			// 905.
-			m_BaseLine = m_FontReader.hhea.ascent * 1000 / m_FontReader.head.unitsPerE;
-			m_Descent = m_FontReader.hhea.descent * 1000 / m_FontReader.head.unitsPerE;
+			m_BaseLine = m_FontReader.hhea.ascent * 1000 / m_FontReader.head.unitsPerEm;
+			m_Descent = m_FontReader.hhea.descent * 1000 / m_FontReader.head.unitsPerEm;
 
 			m_CIDFontType2 = new CIDFontType2Object(m_FontReader, objs, embed);
 
@@ -146,9 +146,9 @@ namespace JalvoRia.PDF.Objects
 				Object [] widths = new Object [Math.Max(l - f + 1, 0)];
 				HmtxTable hmtx = m_FontReader.hmtx;
 				CmapTable cmap = m_FontReader.cmap;
-				int unit = m_FontReader.head.unitsPerE;
+				int unit = m_FontReader.head.unitsPerEm;
 				int maxWidth = m_FontReader.hhea.advanceWidthMax * 1000
-					/ m_FontReader.head.unitsPerE;
+					/ m_FontReader.head.unitsPerEm;
 				int idx = 0;
 				for (char i = f; i <= l; i++)
 				{
@@ -348,7 +348,7 @@ namespace JalvoRia.PDF.Objects
 				{
 					w = font.m_FontReader.hhea.advanceWidthMax;
 				}
-				w = w * 1000 / font.m_FontReader.head.unitsPerE;
+				w = w * 1000 / font.m_FontReader.head.unitsPerEm;
 				width += w;
 
 				if (font.IsStandardFont)
@@ -562,7 +562,7 @@ namespace JalvoRia.PDF.Objects
 				m_Dictionary["BaseFont"] = "/" + m_FontReader.AsciiName;
 				m_Dictionary["CIDSystemInfo"] = cidSystemInfo;
 				m_Dictionary["DW"] = m_FontReader.hhea.advanceWidthMax * 1000
-					/ m_FontReader.head.unitsPerE;
+					/ m_FontReader.head.unitsPerEm;
 				m_Dictionary["FontDescriptor"] = new ReferenceObject(m_FontDescriptor);
 			}
 
@@ -580,7 +580,7 @@ namespace JalvoRia.PDF.Objects
 				int defaultSpace = (int)m_Dictionary["DW"];
 				HmtxTable hmtx = m_FontReader.hmtx;
 				CmapTable cmap = m_FontReader.cmap;
-				int unit = m_FontReader.head.unitsPerE;
+				int unit = m_FontReader.head.unitsPerEm;
 				StringBuilder buf = new StringBuilder();
 				buf.Append('[');
 				for (int i = 0; i < useChars.Length; i++)
@@ -627,7 +627,7 @@ namespace JalvoRia.PDF.Objects
 			internal FontDescriptorObject(FontReader fontReader) : base()
 			{
 				m_FontReader = fontReader;
-				int unit = m_FontReader.head.unitsPerE;
+				int unit = m_FontReader.head.unitsPerEm;
 				HheaTable hhea = m_FontReader.hhea;
 				HeadTable head = m_FontReader.head;
 

@@ -271,7 +271,7 @@ namespace JalvoRia.PDF.Font
 
 	internal class HeadTable
 	{
-		public int unitsPerE;
+		public int unitsPerEm;
 		public int xMin;
 		public int yMin;
 		public int xMax;
@@ -281,7 +281,7 @@ namespace JalvoRia.PDF.Font
 		internal HeadTable(FontReader r)
 		{
 			int t = r.Table("head");
-			unitsPerE = r.U16(t + 18);
+			unitsPerEm = r.U16(t + 18);
 			xMin = r.S16(t + 36);
 			yMin = r.S16(t + 38);
 			xMax = r.S16(t + 40);
